@@ -48,7 +48,7 @@ Public Class WebForm1
     ''' <summary>
     ''' Each check catches its own exceptions, so one failure never stops the checks after it.
     ''' </summary>
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
 
         'Test PInvoke
         Me.lblPInvoke.Text = "Allowed"

@@ -48,6 +48,8 @@ Public Class phonelist
 		'Put user code to initialize the page here
 		If Page.IsPostBack <> True Then
 			BindGrid()
+			lblUserName.Text = User.Identity.Name
+			lblSQLLogin.Text = GetSQLLogin(User.Identity.Name)
 		End If
 	End Sub
 

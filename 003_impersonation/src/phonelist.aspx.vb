@@ -38,6 +38,9 @@ Public Class phonelist
         ' rebinding here would replace the edited text boxes before UpdateCommand reads them.
         If Not Page.IsPostBack Then
             BindGrid()
+            lblASPLogin.Text = User.Identity.Name
+            lblWindowsLogin.Text = System.Security.Principal.WindowsIdentity.GetCurrent().Name
+            lblSQLLogin.Text = GetSQLLogin()
         End If
     End Sub
 
@@ -90,6 +93,7 @@ Public Class phonelist
     End Sub
 
     Private Sub grdPhoneList_UpdateCommand(ByVal source As System.Object, ByVal e As System.Web.UI.WebControls.DataGridCommandEventArgs) Handles grdPhoneList.UpdateCommand
+        oConnection = New SqlConnection("SERVER=localhost;Trusted_Connection=Yes;DATABASE=Northwind")
         Dim oCmd As SqlCommand = New SqlCommand("UpdateEmployee", oConnection)
 
         ' These cell indexes depend on the grid's column order, with Controls(0) being the edit

@@ -7,6 +7,9 @@ namespace WebServiceInterface
 {
 	public partial class Global : System.Web.HttpApplication
 	{
+		//Required by the Component Designer
+		private IContainer components = null;
+
 		/// <summary>
 		/// ASP.NET creates HttpApplication instances itself and may pool several, so this
 		/// constructor can run more than once per application.
