@@ -13,15 +13,15 @@ Public Module PhoneList
     ''' </summary>
     Public Sub AssertEditUpdateCancel(ByVal page As Browser)
         Dim phone = "555-" & Environment.TickCount Mod 10000
-        page.Click("grdPhoneList$ctl02$ctl00")
-        Assert.Contains("name=""grdPhoneList$ctl02$ctl04""", page.Html)
-        page.Click("grdPhoneList$ctl02$ctl00", "grdPhoneList$ctl02$ctl04", phone)
-        Assert.DoesNotContain("grdPhoneList$ctl02$ctl04", page.Html)
+        page.Click("grdPhoneList$ctl01$ctl00")
+        Assert.Contains("name=""grdPhoneList$ctl01$ctl04""", page.Html)
+        page.Click("grdPhoneList$ctl01$ctl00", "grdPhoneList$ctl01$ctl04", phone)
+        Assert.DoesNotContain("grdPhoneList$ctl01$ctl04", page.Html)
         Assert.Contains(">" & phone & "<", page.Html)
 
-        page.Click("grdPhoneList$ctl02$ctl00")
-        page.Click("grdPhoneList$ctl02$ctl01", "grdPhoneList$ctl02$ctl04", "cancelled")
-        Assert.DoesNotContain("grdPhoneList$ctl02$ctl04", page.Html)
+        page.Click("grdPhoneList$ctl01$ctl00")
+        page.Click("grdPhoneList$ctl01$ctl01", "grdPhoneList$ctl01$ctl04", "cancelled")
+        Assert.DoesNotContain("grdPhoneList$ctl01$ctl04", page.Html)
         Assert.DoesNotContain("cancelled", page.Html)
         page.Open(page.Url.AbsolutePath)
         Assert.Contains(">" & phone & "<", page.Html)

@@ -24,7 +24,7 @@ namespace WebServiceInterface.Tests
             XDocument answer = XDocument.Parse(await response.Content.ReadAsStringAsync());
 
             // The rows that db/Northwind.sql inserts into Products: (id, 'name', price).
-            string script = File.ReadAllText(AppDomain.CurrentDomain.BaseDirectory + "../../../../../db/Northwind.sql");
+            string script = File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../../db/Northwind.sql"));
             string inserts = script.Substring(script.IndexOf("INSERT INTO Products"));
             var expected = Regex.Matches(inserts.Substring(0, inserts.IndexOf("GO")), @"\((\d+), '((?:[^']|'')*)', ([\d.]+)\)")
                 .Cast<Match>().Select(m => m.Groups[1].Value + " " + m.Groups[2].Value.Replace("''", "'") + " " + double.Parse(m.Groups[3].Value));
