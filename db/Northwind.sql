@@ -39,8 +39,9 @@ GO
 CREATE PROCEDURE UpdateEmployee
     @FirstName varchar(50),
     @LastName varchar(50),
-    @HomePhone varchar(50)
+    @HomePhone varchar(50),
+    @EmployeeID int
 AS
-UPDATE Employees SET HomePhone = @HomePhone
-WHERE FirstName = @FirstName AND LastName = @LastName
+UPDATE Employees SET FirstName = @FirstName, LastName = @LastName, HomePhone = @HomePhone
+WHERE EmployeeID = @EmployeeID
 GO

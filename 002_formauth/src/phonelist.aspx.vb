@@ -160,6 +160,10 @@ Public Class phonelist
 		oParameter.Direction = ParameterDirection.Input
 		oParameter.Value = HomePhoneTextBox.Text
 
+		oParameter = oCommand.Parameters.Add("@EmployeeID", SqlDbType.Int)
+		oParameter.Direction = ParameterDirection.Input
+		oParameter.Value = CInt(e.Item.Cells(1).Text)
+
 		oConnection.Open()
 		oCommand.ExecuteNonQuery()
 		oConnection.Close()

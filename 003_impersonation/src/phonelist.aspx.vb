@@ -121,6 +121,10 @@ Public Class phonelist
         oParam.Direction = ParameterDirection.Input
         oParam.Value = txtPhone.Text
 
+        oParam = oCmd.Parameters.Add("@EmployeeID", SqlDbType.Int)
+        oParam.Direction = ParameterDirection.Input
+        oParam.Value = CInt(e.Item.Cells(1).Text)
+
         oConnection.Open()
         oCmd.ExecuteNonQuery()
         oConnection.Close()

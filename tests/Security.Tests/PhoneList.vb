@@ -9,14 +9,17 @@ Public Module PhoneList
     End Sub
 
     ''' <summary>
-    ''' Edit, Update and Cancel on the first row: Update saves the typed phone, Cancel drops it.
+    ''' Edit, Update and Cancel on the first row: Update saves the typed first name and phone to
+    ''' that employee, Cancel drops them.
     ''' </summary>
     Public Sub AssertEditUpdateCancel(ByVal page As Browser)
         Dim phone = "555-" & Environment.TickCount Mod 10000
+        Dim firstName = "Steve" & Environment.TickCount Mod 10000
         page.Click("grdPhoneList$ctl01$ctl00")
         Assert.Contains("name=""grdPhoneList$ctl01$ctl04""", page.Html)
-        page.Click("grdPhoneList$ctl01$ctl00", "grdPhoneList$ctl01$ctl04", phone)
+        page.Click("grdPhoneList$ctl01$ctl00", "grdPhoneList$ctl01$ctl02", firstName, "grdPhoneList$ctl01$ctl04", phone)
         Assert.DoesNotContain("grdPhoneList$ctl01$ctl04", page.Html)
+        Assert.Contains(">" & firstName & "<", page.Html)
         Assert.Contains(">" & phone & "<", page.Html)
 
         page.Click("grdPhoneList$ctl01$ctl00")
