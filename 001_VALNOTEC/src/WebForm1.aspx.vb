@@ -154,7 +154,7 @@ Public Class WebForm1
 
         Try
             Dim sSQL As String = "select * from products"
-            Dim connToNw As New SqlConnection("server=localhost;database=northwind;uid=sa")
+            Dim connToNw As New SqlConnection(System.Configuration.ConfigurationManager.ConnectionStrings("Northwind").ConnectionString)
             Dim da As New SqlDataAdapter(sSQL, connToNw)
 
             Dim dtsNw As New DataSet

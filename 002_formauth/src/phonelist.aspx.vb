@@ -91,7 +91,7 @@ Public Class phonelist
 							   "From Employees " & _
 							   "Order By LastName"
 
-		Dim strConnect As String = "SERVER=localhost;DATABASE=Northwind;UID=sa;PWD=;"
+		Dim strConnect As String = System.Configuration.ConfigurationManager.ConnectionStrings("Northwind").ConnectionString
 		Dim daMyCommand As New SqlDataAdapter(strSQL, strConnect)
 
 		Dim dsMyDataSet As New DataSet
@@ -122,7 +122,7 @@ Public Class phonelist
 	  ByVal e As System.Web.UI.WebControls.DataGridCommandEventArgs) _
 	  Handles grdPhoneList.UpdateCommand
 
-		oConnection = New SqlConnection("SERVER=localhost;DATABASE=Northwind;UID=sa;PWD=;")
+		oConnection = New SqlConnection(System.Configuration.ConfigurationManager.ConnectionStrings("Northwind").ConnectionString)
 
 		Dim oCommand As New SqlCommand("UpdateEmployee", oConnection)
 
