@@ -66,11 +66,12 @@ Public Class phonelist
 		Dim strConnect As String = builder.ConnectionString
 		Dim ssql As String = "Select system_user"
 
-		Dim objCon As New SqlConnection(strConnect)
-		objCon.Open()
+		Using objCon As New SqlConnection(strConnect)
+			objCon.Open()
 
-		Dim objCmd As New SqlCommand(ssql, objCon)
-		Return CStr(objCmd.ExecuteScalar())
+			Dim objCmd As New SqlCommand(ssql, objCon)
+			Return CStr(objCmd.ExecuteScalar())
+		End Using
 
 	End Function
 
@@ -165,8 +166,11 @@ Public Class phonelist
 		oParameter.Value = CInt(e.Item.Cells(1).Text)
 
 		oConnection.Open()
-		oCommand.ExecuteNonQuery()
-		oConnection.Close()
+		Try
+			oCommand.ExecuteNonQuery()
+		Finally
+			oConnection.Close()
+		End Try
 
 		' Exit Edit mode
 		grdPhoneList.EditItemIndex = -1

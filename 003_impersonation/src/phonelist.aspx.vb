@@ -56,10 +56,11 @@ Public Class phonelist
         Dim sSQL As String = "Select system_user"
 
 
-        Dim objConnection As New SqlConnection(sCon)
-        objConnection.Open()
-        Dim oCommand As New SqlCommand(sSQL, objConnection)
-        GetSQLLogin = CStr(oCommand.ExecuteScalar())
+        Using objConnection As New SqlConnection(sCon)
+            objConnection.Open()
+            Dim oCommand As New SqlCommand(sSQL, objConnection)
+            GetSQLLogin = CStr(oCommand.ExecuteScalar())
+        End Using
     End Function
 
     Public Sub BindGrid()
@@ -126,8 +127,11 @@ Public Class phonelist
         oParam.Value = CInt(e.Item.Cells(1).Text)
 
         oConnection.Open()
-        oCmd.ExecuteNonQuery()
-        oConnection.Close()
+        Try
+            oCmd.ExecuteNonQuery()
+        Finally
+            oConnection.Close()
+        End Try
 
         ' Setting -1 ends edit mode. It must come before BindGrid so the row renders read-only.
         grdPhoneList.EditItemIndex = -1
