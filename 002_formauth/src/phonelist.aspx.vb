@@ -128,9 +128,9 @@ Public Class phonelist
 		Dim oCommand As New SqlCommand("UpdateEmployee", oConnection)
 
 		'Need to use a template column to create the textbox that can be accessible
-		Dim FirstNameTextBox As TextBox = CType(CType(e.Item, TableRow).Cells(2).Controls(0), TextBox)
-		Dim LastNameTextBox As TextBox = CType(CType(e.Item, TableRow).Cells(3).Controls(0), TextBox)
-		Dim HomePhoneTextBox As TextBox = CType(CType(e.Item, TableRow).Cells(4).Controls(0), TextBox)
+		Dim FirstNameTextBox As TextBox = CType(e.Item.Cells(2).Controls(0), TextBox)
+		Dim LastNameTextBox As TextBox = CType(e.Item.Cells(3).Controls(0), TextBox)
+		Dim HomePhoneTextBox As TextBox = CType(e.Item.Cells(4).Controls(0), TextBox)
 
 		' Trace output appears only when page tracing is enabled.
 		Trace.Write("FirstName " & FirstNameTextBox.Text)

@@ -89,7 +89,7 @@ Public Class phonelist
 
     Private Sub grdPhoneList_EditCommand(ByVal source As System.Object, ByVal e As System.Web.UI.WebControls.DataGridCommandEventArgs) Handles grdPhoneList.EditCommand
         ' The new edit row only appears after the grid is rebound.
-        grdPhoneList.EditItemIndex = CInt(e.Item.ItemIndex)
+        grdPhoneList.EditItemIndex = e.Item.ItemIndex
         BindGrid()
     End Sub
 
