@@ -102,7 +102,7 @@ Public Class login
     ''' SignOut must run before Redirect, because Response.Redirect ends the request and any later
     ''' code would not run.
     ''' </summary>
-    Private Sub hlSignOut_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles hSignOut.Click
+    Private Sub hSignOut_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles hSignOut.Click
         FormsAuthentication.SignOut()
         Response.Redirect("default.aspx")
     End Sub
