@@ -118,10 +118,10 @@ Public Class WebForm1
     Private Function ReadEventLog() As String
 
         Try
-            Dim m_eventLogger As New EventLog
-            m_eventLogger.Source = "Application"
+            Dim eventLogger As New EventLog
+            eventLogger.Source = "Application"
             ' An empty Application log makes Entries(0) throw, which also reports Not Allowed.
-            Dim content As String = m_eventLogger.Entries(0).Message
+            Dim content As String = eventLogger.Entries(0).Message
         Catch ex As Exception
             Return "Not Allowed"
         End Try
